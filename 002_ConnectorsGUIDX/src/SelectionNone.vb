@@ -1,0 +1,33 @@
+Imports DevExpress.XtraGrid.Columns
+Imports DevExpress.XtraGrid.Views.Grid
+Public Class SelectionNone
+    Implements ISelectionStrategy
+
+
+    Private _manager As SelectionManager
+    Public Sub New(manager As SelectionManager)
+        _manager = manager
+    End Sub
+    ''' <summary>
+    ''' Suspend first so the per-cell writes below do not move the count one by one.
+    ''' </summary>
+    Public Sub ApplySelection(ByRef view As GridView, ByRef col As GridColumn) Implements ISelectionStrategy.ApplySelection
+        Try
+            _manager.Suspend()
+            view.BeginDataUpdate()
+
+            For row = 0 To view.DataRowCount - 1
+                ' Rows already False are not written again.
+                If view.GetRowCellValue(row, col) <> False Then
+                    view.SetRowCellValue(row, col, False)
+                End If
+            Next
+        Catch ex As Exception
+        Finally
+            ' Finally resumes and ends the update even if the loop stops partway. Here Resume
+            ' recounts before EndDataUpdate.
+            _manager.Resume()
+            view.EndDataUpdate()
+        End Try
+    End Sub
+End Class

@@ -1,0 +1,25 @@
+Public Class SplashActionAfterLoadData
+    Implements ISplashAction
+
+    Private _sc As SplashScreen
+    Private _rc As Integer
+    Public Sub New(screen As SplashScreen, rowsCount As Integer)
+        _sc = screen
+        _rc = rowsCount
+    End Sub
+
+    ''' <summary>
+    ''' Freezes the timer and replaces the progress bar with the loaded row count.
+    ''' </summary>
+    Public Sub Execute() Implements ISplashAction.Execute
+
+        _sc.LblReadDataCaption.Visible = True
+        _sc.PBReadData.Visible = False
+        _sc.Timer1.Enabled = False
+        _sc.LblTimer.Visible = False
+        ' For example, 250 rows shows "250 Datensätze geladen".
+        _sc.LblReadDataCaption.Text = $"{_rc} Datensätze geladen"
+        _sc.picReadData.Visible = True
+
+    End Sub
+End Class

@@ -1,0 +1,17 @@
+Imports log4net.Appender
+
+Public Class CsvAppender
+    Inherits RollingFileAppender
+
+    Public Sub New()
+    End Sub
+
+    Protected Overrides Sub WriteHeader()
+        ' The header is written only into an empty file, so appending to an existing log never
+        ' repeats it.
+        If MyBase.LockingModel.AcquireLock().Length = 0L Then
+            MyBase.WriteHeader()
+        End If
+    End Sub
+
+End Class
