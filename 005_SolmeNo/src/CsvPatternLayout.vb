@@ -25,7 +25,7 @@ Public Class CsvPatternLayout
 
     Public Shared ReadOnly Property SeparatorCode As String
         Get
-            Return String.Format("", AscW(separatorChar))
+            Return String.Format("&#{0};", AscW(separatorChar))
         End Get
     End Property
 
@@ -40,15 +40,15 @@ Public Class CsvPatternLayout
 
     Public Shared ReadOnly Property LimiterCode As String
         Get
-            Return String.Format("", AscW(limiterChar))
+            Return String.Format("&#{0};", AscW(limiterChar))
         End Get
     End Property
 
     Public Overrides Sub ActivateOptions()
         ' Converters must be added before the base ActivateOptions parses the pattern, or it will
         ' not recognize them.
-        MyBase.AddConverter("", GetType(NewFieldConverter))
-        MyBase.AddConverter("", GetType(EndRowConverter))
+        MyBase.AddConverter("newfield", GetType(NewFieldConverter))
+        MyBase.AddConverter("endrow", GetType(EndRowConverter))
         MyBase.ActivateOptions()
     End Sub
 

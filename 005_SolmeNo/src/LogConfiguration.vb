@@ -10,17 +10,17 @@ Friend Module LogConfiguration
     ''' LogWrapper.Log, so their count and order must match it.
     ''' </summary>
     Private DefaultFields As ConfigField() = {
-        New ConfigField("", GetType(DateTime), "Timestamp", True),
-        New ConfigField("", GetType(DateTime), "Timestamp_Day", True),
-        New ConfigField("", GetType(Integer), "Timestamp_Unix", True),
+        New ConfigField("Date", GetType(DateTime), "Timestamp", True),
+        New ConfigField("Day", GetType(DateTime), "Timestamp_Day", True),
+        New ConfigField("Unix", GetType(Integer), "Timestamp_Unix", True),
         New ConfigField("Config", GetType(String), "UserPc", True),
-        New ConfigField("", GetType(Integer), "SessionId", False),
-        New ConfigField("", GetType(Integer), "", False),
-        New ConfigField("", GetType(String), "", True),
-        New ConfigField("", GetType(String), "", True),
-        New ConfigField("", GetType(String), "", False),
-        New ConfigField("", GetType(String), "", False),
-        New ConfigField("", GetType(String), "", False)
+        New ConfigField("Target", GetType(Integer), "SessionId", False),
+        New ConfigField("Verbosity", GetType(Integer), "", False),
+        New ConfigField("Level", GetType(String), "", True),
+        New ConfigField("Message", GetType(String), "", True),
+        New ConfigField("Message2", GetType(String), "", False),
+        New ConfigField("Message3", GetType(String), "", False),
+        New ConfigField("Message4", GetType(String), "", False)
     }
 
     Friend Function GetDefaultFields() As ConfigField()

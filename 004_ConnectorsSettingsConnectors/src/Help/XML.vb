@@ -254,7 +254,7 @@ Namespace Help
                 xmlChk = New XmlDocument
                 Dim el As XmlElement = xmlChk.CreateElement("test")
                 Dim att As XmlAttribute = CreateAttribute("nametest", el)
-                att.Value = attribValue
+                att.Value = XmlConvert.VerifyXmlChars(attribValue)
                 Return True
             Catch ex As Exception
                 Return False
