@@ -222,6 +222,7 @@ Namespace XtraGrid.Views.Grid
                 AddHandler table.CurrentCellDirtyStateChanged, Sub() If _table.IsCurrentCellDirty Then OnUserEdit()
                 AddHandler table.CellContentClick, Sub() If TypeOf _table.CurrentCell Is DataGridViewCheckBoxCell Then OnUserEdit()
                 AddHandler table.CellValueChanged, AddressOf OnTableCellValueChanged
+                AddHandler table.CellEndEdit, Sub() _editPending = False
             End If
             _table = table
             table.Columns.Clear()
