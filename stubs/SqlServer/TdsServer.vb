@@ -192,6 +192,7 @@ Public Class TdsServer
         w.Byte1(&H81)
         w.UInt16(rows(0).Length)
         For Each name As String In rows(0)
+            ' User type 0, nullable, NVARCHAR(4000) with a Latin1 collation, then the name.
             w.Bytes(New Byte() {0, 0, 0, 0, 1, 0, &HE7, &H40, &H1F, 9, 4, &HD0, 0, &H34})
             w.BVarChar(name)
         Next
