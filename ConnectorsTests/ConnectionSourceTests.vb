@@ -139,6 +139,7 @@ Public Class ConnectionSourceTests
 
         Assert.IsType(Of ConnectionSourceODBC)(create("oDbC", ""))
         Assert.IsType(Of ConnectionSourceSQL)(create("sql", ""))
+        Assert.Equal(ConnectionSources.SQL, create("sql", "").ConnectionSourceType)
         Assert.IsType(Of ConnectionSourceCSV)(create("CSV", "/daten/a.csv"))
         Assert.IsType(Of ConnectionSourceADOOld)(create("ado", "/daten/a.mdb"))
         Assert.IsType(Of ConnectionSourceADO)(create("ADO", "/daten/a.accdb"))

@@ -32,7 +32,7 @@ Namespace Connectors
 
         Public Overrides ReadOnly Property ConnectionSourceType() As ConnectionSources
             Get
-                Return ConnectionSources.ADO
+                Return ConnectionSources.SQL
             End Get
         End Property
 
