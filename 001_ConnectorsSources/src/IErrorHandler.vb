@@ -20,7 +20,7 @@ Public Class ErrHandlerLogFile : Implements IErrorHandler
     ''' </summary>
     Public Sub ReportMessage(ByVal Msg As String, ByVal src As String) Implements IErrorHandler.ReportMessage
         Try
-            IO.File.AppendAllText(_file.FullName, Now.ToString & " * " & Msg & " * " & src)
+            IO.File.AppendAllText(_file.FullName, Now.ToString & " * " & Msg & " * " & src & Environment.NewLine)
         Catch ex As Exception
         End Try
     End Sub

@@ -1,6 +1,7 @@
 Imports System.Data.OleDb
 Imports System.IO
 Imports System.Text
+Imports System.Text.RegularExpressions
 
 Namespace Connectors
 
@@ -120,19 +121,25 @@ Namespace Connectors
         End Sub
 
         ''' <summary>
-        ''' The section name must equal the file name including its extension. ColNameHeader is
-        ''' always True here, whatever HDR the connection string carries.
+        ''' The section name must equal the file name including its extension. ColNameHeader follows
+        ''' the header setting, as HDR in the connection string does: only NO means no header row.
+        ''' The sections of other files in the folder are kept.
         ''' </summary>
         Private Function GenerateSchemaIni() As Boolean
             Dim _files As String = IO.Path.Combine(_csv_database, "schema.ini")
             Dim _schema As New StringBuilder
             _schema.AppendLine("[" & _csv_table & "]")
-            _schema.AppendLine("ColNameHeader=True")
+            _schema.AppendLine("ColNameHeader=" & (Me._manager._header.ToUpper <> "NO").ToString)
             _schema.AppendLine("CharacterSet=ANSI")
             _schema.AppendLine("Format=Delimited(;)")
 
             Try
-                IO.File.WriteAllText(_files, _schema.ToString)
+                If IO.File.Exists(_files) Then
+                    Dim _others As String = IO.File.ReadAllText(_files, Encoding.Default)
+                    _others = Regex.Replace(_others, "^\[" & Regex.Escape(_csv_table) & "\].*?(?=^\[|\z)", "", RegexOptions.IgnoreCase Or RegexOptions.Multiline Or RegexOptions.Singleline)
+                    _schema.Insert(0, _others.TrimEnd() & Environment.NewLine)
+                End If
+                IO.File.WriteAllText(_files, _schema.ToString, Encoding.Default)
                 Return True
             Catch ex As Exception
 

@@ -30,7 +30,7 @@ Namespace Connectors
 
         ''' <summary>
         ''' Order matters. No path but both table and database names gives SQL. An existing file is
-        ''' chosen by extension, compared case-sensitively, so ".CSV" gives UNKNOWN. A path that is
+        ''' chosen by extension in any letter case, so ".CSV" gives CSV. A path that is
         ''' not an existing file still gives SQL when both names are set. Everything else gives
         ''' UNKNOWN.
         ''' </summary>
@@ -43,7 +43,7 @@ Namespace Connectors
 
                 Dim _info As New FileInfo(providerSettings.db_path)
                 If _info.Exists Then
-                    Select Case _info.Extension
+                    Select Case _info.Extension.ToLower
                         Case ".csv"
                             Return ConnectionSources.CSV
                         Case ".xls", ".xlsx", ".xlsm"
@@ -83,9 +83,9 @@ Namespace Connectors
                     Case ConnectionSources.ADO
                         If Me._path.Length > 0 Then
                             Dim _fileInfo As FileInfo = New System.IO.FileInfo(_path)
-                            Select Case _fileInfo.Extension
-                                ' Only the exact extension ".mdb" selects ADOOld. Any other
-                                ' extension gets ADO.
+                            Select Case _fileInfo.Extension.ToLower
+                                ' Only the extension ".mdb", in any letter case, selects ADOOld.
+                                ' Any other extension gets ADO.
                                 Case ".mdb" : Return New ConnectionSourceADOOld(Me)
                                 Case Else : Return New ConnectionSourceADO(Me)
                             End Select
@@ -97,9 +97,9 @@ Namespace Connectors
                     Case ConnectionSources.Excel
                         If Me._path.Length > 0 Then
                             Dim _fileInfo As FileInfo = New System.IO.FileInfo(_path)
-                            Select Case _fileInfo.Extension
-                                ' Only ".xls" gets the Excel 8.0 connector. ".xlsx", ".xlsm" and
-                                ' others get the Excel 12.0 one.
+                            Select Case _fileInfo.Extension.ToLower
+                                ' Only ".xls", in any letter case, gets the Excel 8.0 connector.
+                                ' ".xlsx", ".xlsm" and others get the Excel 12.0 one.
                                 Case ".xls" : Return New ConnectionSourceExcelOld(Me)
                                 Case Else : Return New ConnectionSourceExcel(Me)
                             End Select
