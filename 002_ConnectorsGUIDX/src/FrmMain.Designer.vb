@@ -76,7 +76,7 @@ Partial Class FrmMain
         Me.btnClose.Id = 2
         Me.btnClose.ImageOptions.SvgImage = CType(resources.GetObject("btnClose.ImageOptions.SvgImage"), DevExpress.Utils.Svg.SvgImage)
         Me.btnClose.Name = "btnClose"
-        ToolTipItem2.AllowHtmlText = DevExpress.Utils.DefaultBoolean.[False]
+        ToolTipItem2.AllowHtmlText = DevExpress.Utils.DefaultBoolean.[True]
         ToolTipItem2.Text = "Beendet die Anwendung." & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10) & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10) & "<backcolor><b>Die Daten werden <u>NICHT </u><color:Tomato>übernommen</color>.</b>" &
     "</backcolor>"
         SuperToolTip2.Items.Add(ToolTipItem2)

@@ -88,7 +88,8 @@ Public Class FrmMain
             ' OnConnectionError.
             AddHandler ds.ConnectionError, AddressOf OnConnectionError
             ds.CreateAndOpenConnection()
-            Grid.DataSource = ds.BindingSource
+            ' The rows are read here; the grid is bound on the UI thread in RunWorkerCompleted.
+            e.Result = ds.BindingSource
         Catch ex As Exception
             MessageBox.Show($"Fehler beim Initialisieren der Datenquelle: {Environment.NewLine}{ex.Message}", "Initialisierungsfehler", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
@@ -96,6 +97,7 @@ Public Class FrmMain
 
     Private Sub WorkerDataSource_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles WorkerDataSource.RunWorkerCompleted
         _workerCompleted = True
+        Grid.DataSource = e.Result
     End Sub
 
     Private Sub OnConnectionError(connSource As String, ex As Exception)
