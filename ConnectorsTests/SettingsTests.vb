@@ -20,6 +20,7 @@ Public Class SettingsTests
         Assert.Equal(1, _settings.Templates.IndexOf("artikel SQL"))
         Assert.Null(_settings.Templates("Unbekannt"))
         Assert.Equal(1, _settings.Templates.Count("Artikel"))
+        Assert.Throws(Of FileNotFoundException)(Function() New ConnectorSettings(Path.Combine(NewFolder(), "fehlt.xml")))
     End Sub
 
     <Fact>
@@ -38,6 +39,9 @@ Public Class SettingsTests
         Assert.Equal(ADD_RESULT.ProtectedName, templates.AddCheck("New_Template"))
         Assert.Equal(ADD_RESULT.AlreadyExists, templates.Add("artikel sql"))
         Assert.Equal(3, templates.Count)
+        Dim english As ConnectorSettingsTemplates = New ConnectorSettings(_file, "en").Templates
+        Assert.Equal(ADD_RESULT.OK, english.Add("New"))
+        Assert.Equal("New", english("new").XMLElement.GetAttribute("en"))
     End Sub
 
     <Fact>

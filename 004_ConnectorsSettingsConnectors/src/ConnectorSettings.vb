@@ -30,6 +30,7 @@ Public Class ConnectorSettings
             _templates = New ConnectorSettingsTemplates(Me, _settings_language)
 
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 

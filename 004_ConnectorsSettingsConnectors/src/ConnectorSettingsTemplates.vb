@@ -143,9 +143,8 @@ Public Class ConnectorSettingsTemplates
 
             'set template name
             Help.XML.SetAttribValue(newXmlTemplNode, "key", new_template_name, True)
-            ' The display text is written under "de", whatever language this collection was built
-            ' with.
-            Help.XML.SetAttribValue(newXmlTemplNode, "de", new_template_name, True)
+            ' The display text is written under the language this collection was built with.
+            Help.XML.SetAttribValue(newXmlTemplNode, _language_key, new_template_name, True)
             ' The clone carries template="1" from the master. If it stayed, ReadTemplate would
             ' treat the new node as a second master. The fallback value "" is likewise not "1".
             Try

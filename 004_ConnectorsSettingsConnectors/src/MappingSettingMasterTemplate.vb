@@ -58,8 +58,7 @@ Public Class MappingSettingMasterTemplate
 
     ''' <summary>
     ''' The reverse of GetElementVisibleName: it finds the child whose language attribute equals the
-    ''' shown text. No match, or an error such as a name containing ' that breaks the XPath literal,
-    ''' returns the input unchanged.
+    ''' shown text. No match, or an error, returns the input unchanged.
     ''' </summary>
     Public Function GetElementName(ByVal destination_object_key As String, ByVal visibleElementName As String) As String
         Try
@@ -71,7 +70,7 @@ Public Class MappingSettingMasterTemplate
             destination_object_node = Help.XML.SelectSingleNode(_master_template.MappingSettings.Root, destination_object_key)
 
             Dim res As XmlElement
-            res = CType(destination_object_node.SelectSingleNode("*[@" + Language + "='" + visibleElementName + "']"), XmlElement)
+            res = Help.XML.FindNodeByAttribValue(destination_object_node, "*", Language, visibleElementName)
 
             If res Is Nothing Then
                 Return visibleElementName

@@ -44,7 +44,7 @@ Public Class MappingSettings
                 _assignmentsList = l
                 Return l
             Catch ex As Exception
-                Debugger.Break()
+                If Debugger.IsAttached Then Debugger.Break()
                 Return Nothing
             End Try
         End Get

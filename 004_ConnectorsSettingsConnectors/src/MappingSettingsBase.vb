@@ -23,11 +23,12 @@ Public Class MappingSettingsBase
     End Sub
 
     ''' <summary>
-    ''' Replaces the root but keeps the pattern cached by DestinationObjectPatternElementIsMappedIn.
+    ''' Replaces the root and drops the pattern cached by DestinationObjectPatternElementIsMappedIn.
     ''' </summary>
     Friend Sub FromXML(ByVal xmlElem As XmlElement)
 
         _xml_root = xmlElem
+        _destObjPattern = Nothing
     End Sub
     Dim _destObjPattern As XmlElement
     ''' <summary>
@@ -51,16 +52,17 @@ Public Class MappingSettingsBase
     End Property
     ''' <summary>
     ''' True when any child's text equals name, e.g. "CustNo" when some destination element is
-    ''' mapped from "CustNo". The pattern is cached on first use and not refreshed by FromXML or the
-    ''' DestinationObjectName setter.
+    ''' mapped from "CustNo". The pattern is cached on first use until FromXML or the
+    ''' DestinationObjectName setter drops it. Without a pattern nothing is mapped.
     ''' </summary>
     Public Function DestinationObjectPatternElementIsMappedIn(ByVal name As String) As Boolean
         If _destObjPattern Is Nothing Then
             _destObjPattern = Me.DestinationObjectPattern
         End If
+        If _destObjPattern Is Nothing Then Return False
         Dim l As XmlNodeList
-        l = _destObjPattern.SelectNodes(String.Format("*[.='{0}']", name))
-        Return (l.Count > 0)
+        l = _destObjPattern.SelectNodes("*")
+        Return l.Cast(Of XmlNode).Any(Function(n) n.InnerText = name)
     End Function
 
     Friend Property DestinationObjectName() As String
@@ -69,6 +71,7 @@ Public Class MappingSettingsBase
         End Get
         Set(ByVal Value As String)
             _dest_object_name = Value
+            _destObjPattern = Nothing
         End Set
     End Property
 
