@@ -70,6 +70,21 @@ Public Class LoggingTests
     End Sub
 
     <Fact>
+    Public Sub TheAppenderLeavesAFullFileWithoutHeaderAndReleasesIt()
+        Dim existing As String = Path.Combine(NewFolder(), "log.csv")
+        File.WriteAllText(existing, "alt" & vbLf)
+        Dim layout As New log4net.Layout.PatternLayout("%message") With {.Header = "Kopf"}
+        layout.ActivateOptions()
+        Dim appender As New CsvAppender With {.File = existing, .Layout = layout, .LockingModel = New log4net.Appender.FileAppender.MinimalLock}
+        appender.ActivateOptions()
+
+        Using exclusive As New FileStream(existing, FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+        End Using
+        appender.Close()
+        Assert.Equal("alt" & vbLf, File.ReadAllText(existing))
+    End Sub
+
+    <Fact>
     Public Sub ASubLoggerAddsItsVerbosityToItsParents()
         Dim child As Logger = Root.Value.CreateSubLogger("Kind", 2)
         Dim grandchild As Logger = child.CreateSubLogger("Enkel", 3)

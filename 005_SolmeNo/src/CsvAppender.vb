@@ -8,8 +8,10 @@ Public Class CsvAppender
 
     Protected Overrides Sub WriteHeader()
         ' The header is written only into an empty file, so appending to an existing log never
-        ' repeats it.
-        If MyBase.LockingModel.AcquireLock().Length = 0L Then
+        ' repeats it. The lock taken to read the length is released again before that.
+        Dim length As Long = MyBase.LockingModel.AcquireLock().Length
+        MyBase.LockingModel.ReleaseLock()
+        If length = 0L Then
             MyBase.WriteHeader()
         End If
     End Sub
