@@ -114,7 +114,7 @@ Public Class ResultFile
             For Each patternSubElement As XmlElement In elem.SelectNodes("*[.!='']")
                 Dim columnName As String = patternSubElement.InnerText
                 Try
-                    elem.SelectSingleNode(patternSubElement.Name).InnerText = grdDR.GetColumnValue(columnName)
+                    patternSubElement.InnerText = grdDR.GetColumnValue(columnName)
                 Catch ex As Exception
                     ' A missing column is only logged. That child keeps the column name as its
                     ' text.
