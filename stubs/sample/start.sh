@@ -8,7 +8,7 @@ root="$(cd "$here/../.." && pwd)"
 run="$root/run"
 # The grid layouts go to the folder FrmMain names below the common documents folder, which is the
 # working folder under Mono; the calling program's installer makes it.
-layouts="$(sed -n 's/.*CommonDocuments), "\([^"]*\)").*/\1/p' "$root/002_ConnectorsGUIDX/src/FrmMain.vb" | tr '\\' /)"
+layouts="$(sed -n 's/.*CommonDocuments), "\([^"]*\)").*/\1/p' "$root/ConnectorsGUIDX/FrmMain.vb" | tr '\\' /)"
 mkdir -p "$run/$layouts"
 mono "$root/stubs/SqlServer/bin/Release/net48/SqlServerStandIn.exe" 14330 "$here" &
 server=$!
@@ -16,5 +16,5 @@ trap 'kill $server' EXIT
 sleep 1
 cd "$run"
 # The values go unquoted, as the program expects them: Command() joins the words with spaces.
-MONO_IOMAP=all mono "$root/002_ConnectorsGUIDX/src/bin/Release/net48/ConnectorsGUI_DX.exe" \
+MONO_IOMAP=all mono "$root/ConnectorsGUIDX/bin/Release/net48/ConnectorsGUI_DX.exe" \
     /settings=$here/ConnectorSettings.xml /template=${1:-Artikel SQL} /object=Artikel /result=$run/result.xml
