@@ -21,13 +21,14 @@ Public Class ConnectionSourceSQLCE : Inherits ConnectorsSources.Connectors.Conne
 
     Public Overrides ReadOnly Property AllowedSettings() As ConnectorsSettings.Connectors.ProviderSettingsElements
         Get
-            Return CType(62, ProviderSettingsElements)
+            Return ProviderSettingsElements.db_path Or ProviderSettingsElements.db_name Or ProviderSettingsElements.table_name Or
+                   ProviderSettingsElements.user Or ProviderSettingsElements.pass
         End Get
     End Property
 
     Public Overrides ReadOnly Property ObligatorySettings() As ConnectorsSettings.Connectors.ProviderSettingsElements
         Get
-            Return CType(14, ProviderSettingsElements)
+            Return ProviderSettingsElements.db_path Or ProviderSettingsElements.db_name Or ProviderSettingsElements.table_name
         End Get
     End Property
 

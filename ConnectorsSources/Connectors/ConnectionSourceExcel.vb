@@ -93,12 +93,8 @@ Namespace Connectors
 
         Public Overrides Function Columns() As IList(Of String)
             Try
-                Dim folder As String = String.Empty
-                Dim _filename As String = String.Empty
-                Dim tableURI As String = String.Empty
                 Dim restrictions(3) As String
 
-                restrictions(2) = Me._manager._table_name & "$"
                 restrictions(2) = Me._manager._table_name
                 ' Index 2 of the restrictions is TABLE_NAME. This lookup uses the bare name, while
                 ' the fallback query below appends "$". It needs the connection opened by

@@ -67,9 +67,9 @@ Namespace Connectors
         Public Function CreateConnectionSource() As IConnectionSource
             ' The provider text is matched against the enum names ignoring case, so "excel"
             ' selects Excel. No match returns Nothing.
-            For Each _getNames As String In [Enum].GetNames(GetType(ConnectionSources))
-                If _getNames.ToLower = _provider.ToLower Then
-                    Dim value = [Enum].Parse(GetType(ConnectionSources), _getNames)
+            For Each _name As String In [Enum].GetNames(GetType(ConnectionSources))
+                If _name.ToLower = _provider.ToLower Then
+                    Dim value = [Enum].Parse(GetType(ConnectionSources), _name)
                     Return Me.CreateConnectionSource(DirectCast(value, ConnectionSources))
                 End If
             Next

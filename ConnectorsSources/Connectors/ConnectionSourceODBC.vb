@@ -24,7 +24,6 @@ Namespace Connectors
 
         Public Overrides Function Columns() As IList(Of String)
             Try
-                Dim tableURI As String = String.Empty
                 Dim restrictions(3) As String
                 restrictions(2) = Me._manager._table_name
                 ' In the ODBC Columns schema the restrictions are catalog, schema, table, column,
@@ -50,10 +49,8 @@ Namespace Connectors
         End Property
 
         Protected Overrides Function ConnectionString() As String
-            Dim _str As String = String.Empty
             ' The host value is passed unchanged, for example "DSN=Sales;UID=reader".
-            _str = Me._manager._host
-            Return _str
+            Return Me._manager._host
         End Function
 
         Public Overrides Function CreateAndOpenConnection() As Boolean

@@ -18,15 +18,14 @@ Namespace Connectors
 
         Public Overrides ReadOnly Property AllowedSettings() As ProviderSettingsElements
             Get
-                ' The result depends on AllSettingsValue from the base class and on the two values
-                ' subtracted from it.
-                Return CType(AllSettingsValue - 128 - 2, ProviderSettingsElements)
+                ' Every setting but header and db_path.
+                Return CType(AllSettingsValue - ProviderSettingsElements.header - ProviderSettingsElements.db_path, ProviderSettingsElements)
             End Get
         End Property
 
         Public Overrides ReadOnly Property ObligatorySettings() As ProviderSettingsElements
             Get
-                Return CType(76, ProviderSettingsElements)
+                Return ProviderSettingsElements.db_name Or ProviderSettingsElements.table_name Or ProviderSettingsElements.host
             End Get
         End Property
 
@@ -103,7 +102,7 @@ Namespace Connectors
                 Dim schemaTable As DataTable = reader.GetSchemaTable
                 Dim ret As IList(Of String) = New List(Of String)
 
-                'Wir pr?fen den namen der Spalte in schema in dem die Spaltennamen enthalten
+                'Wir prüfen den namen der Spalte in schema in dem die Spaltennamen enthalten
                 'sind. Bei MySQL "ColumnName" bei SQL Server "ColLike 'Column' % 'Name'".
                 Dim colName As String = String.Empty
                 For Each col As DataColumn In schemaTable.Columns
@@ -116,7 +115,7 @@ Namespace Connectors
                 Next
                 'Wenn wir keine Spalte mit dem Namen "ColumnName" gefunden haben,
                 'nehmen wir an, der eine DBMS benutzt, der konform ist mit dem
-                'OLEDBSchemaTable und der hat diesen Namen f?r die ZeilenSpalte.
+                'OLEDBSchemaTable und der hat diesen Namen für die ZeilenSpalte.
                 If colName = String.Empty Then colName = "ColumnName"
                 For Each row As DataRow In schemaTable.Rows
                     Try
@@ -190,7 +189,7 @@ Namespace Connectors
                 End With
                 Return com
             Catch ex As Exception
-                '::Wir k?nnen hier eine message versenden in der wir angeben, dass die Verbuindung offen gehalten werden muss.
+                '::Wir können hier eine message versenden in der wir angeben, dass die Verbuindung offen gehalten werden muss.
             Finally
 
             End Try
