@@ -186,13 +186,13 @@ Public Class FrmMain
     Private Sub chkHideNotAssignedColumns_CheckedChanged(sender As Object, e As ItemClickEventArgs) Handles chkHideNotAssignedColumns.CheckedChanged
 
         ' Checked means mapped columns only; the "selection" column always stays visible.
-        Dim strategy As IColVisibleStrategy = ColumnVisibleStratege(Not chkHideNotAssignedColumns.Checked)
+        Dim strategy As IColVisibleStrategy = ColumnVisibleStrategy(Not chkHideNotAssignedColumns.Checked)
         For Each col As GridColumn In GridView1.Columns
             col.Visible = strategy.IsColumnVisible(col.FieldName)
         Next
     End Sub
 
-    Private Function ColumnVisibleStratege(showAll As Boolean) As IColVisibleStrategy
+    Private Function ColumnVisibleStrategy(showAll As Boolean) As IColVisibleStrategy
         If showAll Then
             Return New ColumnsVisibleAll()
         Else

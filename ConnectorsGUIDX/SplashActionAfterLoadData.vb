@@ -2,10 +2,10 @@ Public Class SplashActionAfterLoadData
     Implements ISplashAction
 
     Private _sc As SplashScreen
-    Private _rc As Integer
+    Private _rowsCount As Integer
     Public Sub New(screen As SplashScreen, rowsCount As Integer)
         _sc = screen
-        _rc = rowsCount
+        _rowsCount = rowsCount
     End Sub
 
     ''' <summary>
@@ -18,7 +18,7 @@ Public Class SplashActionAfterLoadData
         _sc.Timer1.Enabled = False
         _sc.LblTimer.Visible = False
         ' For example, 250 rows shows "250 Datensätze geladen".
-        _sc.LblReadDataCaption.Text = $"{_rc} Datensätze geladen"
+        _sc.LblReadDataCaption.Text = $"{_rowsCount} Datensätze geladen"
         _sc.picReadData.Visible = True
 
     End Sub

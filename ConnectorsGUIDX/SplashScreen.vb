@@ -35,7 +35,7 @@ Public Class SplashScreen
         End Try
     End Sub
 
-    Private Sub LabelControl1_Click(sender As Object, e As EventArgs) Handles LblTimer.Click
+    Private Sub LblTimer_Click(sender As Object, e As EventArgs) Handles LblTimer.Click
 
     End Sub
 End Class
