@@ -59,8 +59,7 @@ Public Class ResultFile
             For Each element As XmlElement In resultsGetter.Invoke(doc)
                 ' Elements built from the pattern belong to another document and must be imported
                 ' before they can be appended here.
-                Dim adoptedElement As XmlElement = CType(doc.ImportNode(element, True), XmlElement)
-                root.AppendChild(adoptedElement)
+                root.AppendChild(doc.ImportNode(element, True))
             Next
             doc.Save(_filePath)
             Return True
@@ -104,7 +103,7 @@ Public Class ResultFile
         Return results
     End Function
 
-    Private Function CreateXMLFromDataRow(grdDR As ResultRow) As XmlElement
+    Private Function CreateXMLFromDataRow(row As ResultRow) As XmlElement
         Try
             ' Each row works on a deep copy, so the shared pattern keeps its column names for the
             ' next row.
@@ -114,7 +113,7 @@ Public Class ResultFile
             For Each patternSubElement As XmlElement In elem.SelectNodes("*[.!='']")
                 Dim columnName As String = patternSubElement.InnerText
                 Try
-                    patternSubElement.InnerText = grdDR.GetColumnValue(columnName)
+                    patternSubElement.InnerText = row.GetColumnValue(columnName)
                 Catch ex As Exception
                     ' A missing column is only logged. That child keeps the column name as its
                     ' text.
