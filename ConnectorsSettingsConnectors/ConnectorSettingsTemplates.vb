@@ -29,7 +29,7 @@ Public Class ConnectorSettingsTemplates
     Private Class TemplatesEnumerator
         Implements IEnumerator
         Dim _templates As ArrayList
-        Public Property _position As Integer = -1
+        Private _position As Integer = -1
 
         Public Sub New(ByVal list As ArrayList)
             _templates = list

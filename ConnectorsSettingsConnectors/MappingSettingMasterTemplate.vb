@@ -9,12 +9,12 @@ Public Class MappingSettingMasterTemplate
     Inherits MappingSettingsBase
 
     Private _master_template As ConnectorSettingsTemplateMaster
-    Public Sub New(ByVal _ownerSettings As ConnectorSettings, _
+    Public Sub New(ByVal ownerSettings As ConnectorSettings, _
                    ByVal this_template_root As XmlElement, _
                    ByVal master_template As ConnectorSettingsTemplateMaster, _
                    ByVal destination_object_name As String, _
                    ByVal language As String)
-        MyBase.New(_ownerSettings, this_template_root, destination_object_name, language)
+        MyBase.New(ownerSettings, this_template_root, destination_object_name, language)
         _master_template = master_template
     End Sub
 

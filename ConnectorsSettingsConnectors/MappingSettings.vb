@@ -27,13 +27,13 @@ Public Class MappingSettings
                 Dim l As CConnectorsBindingList
                 l = New CConnectorsBindingList
 
-                Dim namespacesPattern As XmlElement
-                namespacesPattern = Help.XML.SelectSingleNode(Me.Root, Me.DestinationObjectName)
+                Dim objectPattern As XmlElement
+                objectPattern = Help.XML.SelectSingleNode(Me.Root, Me.DestinationObjectName)
 
                 Dim mappings As MappingSettingMasterTemplate
-                mappings = CType(_ownerSettings.Templates.MasterTemplate.MappingSettings, MappingSettingMasterTemplate)
+                mappings = _ownerSettings.Templates.MasterTemplate.MappingSettings
                 Dim elem As XmlElement
-                For Each elem In namespacesPattern.SelectNodes("*")
+                For Each elem In objectPattern.SelectNodes("*")
                     Dim overwrite As Boolean
                     ' Only "1" counts as true. A missing or other value means no overwrite.
                     overwrite = (Me.GetOverwrite(elem.Name) = "1")

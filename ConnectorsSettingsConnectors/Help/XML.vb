@@ -17,8 +17,8 @@ Namespace Help
             Else
                 literal = "concat('" & attrValue.Replace("'", "',""'"",'") & "')"
             End If
-            Dim strSearchFo As String = childNodeName & "[@" & attrName & "=" & literal & "]"
-            Return DirectCast(parentNode.SelectSingleNode(strSearchFo), XmlElement)
+            Dim xpath As String = childNodeName & "[@" & attrName & "=" & literal & "]"
+            Return DirectCast(parentNode.SelectSingleNode(xpath), XmlElement)
         End Function
 
 #End Region
