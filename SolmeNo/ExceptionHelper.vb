@@ -19,7 +19,7 @@ Public Module ExceptionHelper
             If String.IsNullOrEmpty(innerMessages) Then
                 result = message
             Else
-                result = String.Format("{0}{1}" & Environment.NewLine & "{2}{3}", message, "", innerMsgPrefix, innerMessages)
+                result = String.Format("{0}" & Environment.NewLine & "{1}{2}", message, innerMsgPrefix, innerMessages)
             End If
         End If
         Return result

@@ -29,8 +29,8 @@ Friend Module LogConfiguration
 
     Private Function PerformReplacements(ByVal configRaw As String, ByVal replacements() As Tuple(Of String, String)) As String
         If replacements IsNot Nothing Then
-            For Each replacmentPair In replacements
-                configRaw = configRaw.Replace(replacmentPair.Item1, replacmentPair.Item2)
+            For Each replacementPair In replacements
+                configRaw = configRaw.Replace(replacementPair.Item1, replacementPair.Item2)
             Next
         End If
         Return configRaw
@@ -48,7 +48,7 @@ Friend Module LogConfiguration
         ' the header below is built.
         CsvPatternLayout.Separator = CChar(vbTab)
         CsvPatternLayout.Limiter = """"c
-        replacements(replacements.Length - 3) = New Tuple(Of String, String)("ESCAPE_CSVSEPARATOR", String.Format("[{0}]", CsvPatternLayout.SeparatorCode, "%newline"))
+        replacements(replacements.Length - 3) = New Tuple(Of String, String)("ESCAPE_CSVSEPARATOR", String.Format("[{0}]", CsvPatternLayout.SeparatorCode))
 
         Dim header As New StringBuilder()
         Dim example As New StringBuilder()
@@ -72,13 +72,12 @@ Friend Module LogConfiguration
         xmlDoc.XmlResolver = Nothing
         xmlDoc.Load(path.FullName)
 
-        Dim used_Encoding = System.Text.Encoding.UTF8
         ' Replacements act on the serialized XML text, in array order, so a later pair sees the
         ' output of earlier ones.
         Dim result = PerformReplacements(xmlDoc.OuterXml, replacements)
         ' log4net is configured from these UTF-8 bytes, and the same text is returned for
         ' SaveRawConfig.
-        Using config = New MemoryStream(used_Encoding.GetBytes(result))
+        Using config = New MemoryStream(Encoding.UTF8.GetBytes(result))
             XmlConfigurator.Configure(config)
         End Using
 

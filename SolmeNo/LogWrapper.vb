@@ -1,6 +1,5 @@
 Imports log4net
 Imports log4net.Core
-Imports log4net.Util
 
 Friend NotInheritable Class LogWrapper
     Inherits LogImpl
@@ -58,22 +57,16 @@ Friend NotInheritable Class LogWrapper
                             ' defaults, so this path uses ToString, and a Nothing value writes
                             ' empty text.
                             If Not String.IsNullOrEmpty(field.GetDescription()) Then
-                                Dim formatStart As String = ""
-                                field = activeFields(i)
-                                text = String.Format(formatStart & field.GetDescription() & "", value)
+                                text = String.Format(field.GetDescription(), value)
                             Else
                                 text = value.ToString()
                             End If
                         End If
                         ' The layout reads these context properties at format time, so they must
                         ' be set right before Logger.Log.
-                        Dim properties As LogicalThreadContextProperties = LogicalThreadContext.Properties
-                        field = activeFields(i)
-                        properties(field.GetName()) = text
+                        LogicalThreadContext.Properties(activeFields(i).GetName()) = text
                     Else
-                        Dim properties As LogicalThreadContextProperties = LogicalThreadContext.Properties
-                        field = activeFields(i)
-                        properties(field.GetName()) = String.Empty
+                        LogicalThreadContext.Properties(activeFields(i).GetName()) = String.Empty
                     End If
                 End If
             Next
